@@ -661,7 +661,7 @@ Public Class Form31
                 If _Wybor_Czy_EXCEL Then
                     'jeżeli plik jest EXCEL-em
                     Select Case ComboBox_TypPliku.Text
-                        Case "RENTEREN_SUMA.xlsm" : RENTEREN_SUMA("", False)
+                        Case "RENTEREN_SUMA.xlsm" : INBAP_SUMA("", False)
                         Case Else
                             oo()
                     End Select
