@@ -64,6 +64,7 @@ Public Class Serwer_SQL
 
     Public Sub Start(Port As Integer)
         _Nasluch = New TcpListener(IPAddress.Loopback, Port)
+        _Nasluch.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         _Nasluch.Start()
         Dim t As New Threading.Thread(
             Sub()
@@ -137,7 +138,7 @@ Public Class Serwer_SQL
                 Wyslij(strumien, odp.ToArray)
             Loop
         Catch ex As Exception
-            Console.Error.WriteLine("DEBUG " & ex.ToString)
+            ' the client went away or the server was stopped
         Finally
             Klient.Close()
             If baza IsNot Nothing Then baza.Dispose()
