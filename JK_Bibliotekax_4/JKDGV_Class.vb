@@ -59,7 +59,7 @@ Public Class JKDGV_Class
         _Dane.Rows.Clear()
         For Each element In _Lista
             Dim guid = CStr(CallByName(element, Kolumna_GUID, CallType.Get))
-            _Dane.Rows.Add({zaznaczone.Contains(guid)}.Concat(_Wlasciwosci.Select(Function(w) w.GetValue(element))).Concat({guid}).ToArray)
+            _Dane.Rows.Add(New Object() {zaznaczone.Contains(guid)}.Concat(_Wlasciwosci.Select(Function(w) w.GetValue(element))).Concat({guid}).ToArray)
         Next
         _WierszSumowania.Text = "Razem: " & String.Join("   ", _Wlasciwosci.Where(Function(w) w.PropertyType Is GetType(Decimal)).Select(
             Function(w) w.Name & " = " & _Dane.Rows.Cast(Of DataRow).Sum(Function(r) CDec(r(w.Name))).ToString("N2")))

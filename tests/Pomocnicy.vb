@@ -18,7 +18,7 @@ Public Class Srodowisko
         Serwer = New Serwer_SQL(IO.Path.Combine(IO.Path.GetTempPath, "jk_testy_" & Guid.NewGuid.ToString("N")),
                                 IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seed.sql"))
         Serwer.Start(Port)
-        Registry.CurrentUser.DeleteSubKeyTree("Software\" & Application.ProductName, False)
+        Kasuj_Ustawienia()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -50,6 +50,29 @@ Public Module Pomocnicy
         Return form31
     End Function
 
+    ''' <summary>The program's settings in the registry, as on a new machine.</summary>
+    Public Sub Kasuj_Ustawienia()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\" & Application.ProductName, False)
+    End Sub
+
+    ''' <summary>Konfiguracja_Call as the blank-icon button opens it, with Akcja done in Form4.</summary>
+    Public Sub Konfiguracja(Okno As Form31, Akcja As Action(Of Form))
+        Using New Gdy_Otwarte(Function(o) TypeOf o Is Form4, Akcja)
+            Okno.SS_Dolny.Items.Cast(Of ToolStripItem).Last.PerformClick()
+        End Using
+    End Sub
+
+    ''' <summary>The program started with its one format switched on and chosen.</summary>
+    Public Function Uruchom_Z_Formatem() As Form31
+        Dim okno = Uruchom()
+        Konfiguracja(okno, Sub(o)
+                               Kontrolka(Of Button)(o, "Button_CheckAll").PerformClick()
+                               Kontrolka(Of Button)(o, "Button_Zapisz").PerformClick()
+                           End Sub)
+        Kontrolka(Of ComboBox)(okno, "ComboBox_TypPliku").SelectedIndex = 0
+        Return okno
+    End Function
+
     Public Function Kontrolka(Of T As Control)(Okno As Control, Nazwa As String) As T
         Return CType(Okno.Controls.Find(Nazwa, True)(0), T)
     End Function
@@ -61,7 +84,7 @@ Public Module Pomocnicy
 
     ''' <summary>Reads the workbook of the tests as Otwórz plik does, choosing it in the file dialog.</summary>
     Public Sub Wczytaj(Okno As Form31, Plik As String)
-        Using New Gdy_Otwarte(Function(o) o.GetType.Name.Contains("FileDialog"), Sub(o)
+        Using New Gdy_Otwarte(Function(o) o.GetType.Name = "DialogForm", Sub(o)
                                                                                     pOpenFileDialog.FileName = Plik
                                                                                     o.Close()
                                                                                 End Sub)
