@@ -539,14 +539,15 @@ Public Class Form31
 
                             JK_Bibliotekax_4.JK_Module_Optima.JK_OPT_Sesja = JK_Bibliotekax_4.JK_Module_Optima.JK_OPT_Login.CreateSession
                             ' The line above opens a new session after every nonzero document,
-                            ' saved or skipped, so the next document does not share the previous
-                            ' one's session objects.
+                            ' saved or skipped (the Catch below does it after a failed one), so the
+                            ' next document does not share the previous one's session objects.
                             JK_Bibliotekax_4.JK_Reduktor_Pamieci.JK_Redukuj_Pamiec()
                         End If
                     Catch ex As Exception
                         JK_Bibliotekax_4.JK_Module1._Bledy_Obsluga_Komunikatow_Catch("#CBłąd zakładania dokumentu", ex,
                                                                                      JK_Bibliotekax_4.JK_Funkcje_Graficzne._Tlo.Biale, JK_Bibliotekax_4.JK_Funkcje_Graficzne._Ikona.Error
                                                                                     )
+                        JK_Bibliotekax_4.JK_Module_Optima.JK_OPT_Sesja = JK_Bibliotekax_4.JK_Module_Optima.JK_OPT_Login.CreateSession
                     End Try
                 Next
                 ' The licence counter is sent the number of saved documents, and only when at

@@ -4,7 +4,8 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' What every test shares: the SQL Server stand-in, started on the port of the program's settings
-''' with a new data folder filled by its seed script, and an empty program key in the registry.
+''' with a new data folder filled by its seed script, and an empty program key in the registry
+''' (under a test host, the library's own name stands for the program's).
 ''' </summary>
 Public Class Srodowisko
     Implements IDisposable
@@ -18,7 +19,8 @@ Public Class Srodowisko
         Serwer = New Serwer_SQL(IO.Path.Combine(IO.Path.GetTempPath, "jk_testy_" & Guid.NewGuid.ToString("N")),
                                 IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seed.sql"))
         Serwer.Start(Port)
-        Kasuj_Ustawienia()
+        Dim klucz = Klucz_Programu().Name
+        Registry.CurrentUser.DeleteSubKeyTree(klucz.Substring(klucz.IndexOf("\"c) + 1), False)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -49,11 +51,6 @@ Public Module Pomocnicy
         Assert.Empty(Komunikaty.Teksty)
         Return form31
     End Function
-
-    ''' <summary>The program's settings in the registry, as on a new machine.</summary>
-    Public Sub Kasuj_Ustawienia()
-        Registry.CurrentUser.DeleteSubKeyTree("Software\" & Application.ProductName, False)
-    End Sub
 
     ''' <summary>Konfiguracja_Call as the blank-icon button opens it, with Akcja done in Form4.</summary>
     Public Sub Konfiguracja(Okno As Form31, Akcja As Action(Of Form))

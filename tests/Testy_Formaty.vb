@@ -7,8 +7,9 @@ Public Class Testy_Formaty
 
     <Fact>
     Public Sub Format_wlaczony_w_Form4_jest_na_liscie_a_wylaczony_znika()
-        Kasuj_Ustawienia()
         Dim okno = Uruchom()
+        Klucz_Programu("CFG\CDN_Lipowa").DeleteValue("Ustawienia formatów", False)
+        okno = Uruchom()
         Assert.Empty(Formaty(okno))
         Konfiguracja(okno, Sub(o)
                                Kliknij_Komorke(Kontrolka(Of DataGridView)(o, "DGV"), 0, 0)

@@ -11,9 +11,9 @@ Public Class Testy_Odczyt
         Dim okno = Uruchom_Z_Formatem()
         Wczytaj(okno, Skoroszyt)
         Assert.Equal({"Jan Kowalski = 120,50",
-                      "Wspólnota Mieszkaniowa Lipowa 12 Spółka z ograniczoną odpowiedzialnością = 1234,50",
-                      "Płatnik Nieznany = 315,00"}, Wiersze(okno))
-        Dim dlugi = ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze(1).Platnik
+                      "Płatnik Nieznany = 315,00",
+                      "Wspólnota Mieszkaniowa Lipowa 12 Spółka z ograniczoną odpowiedzialnością = 1234,50"}, Wiersze(okno))
+        Dim dlugi = ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze(2).Platnik
         Assert.Equal({"L002", "Wspólnota Mieszkaniowa Lipowa 12 Spółka z", "ograniczoną odpowiedzialnością"}, {dlugi.Kod, dlugi.Nazwa1, dlugi.Nazwa2})
         Assert.Equal(Kontrolka(Of DataGridView)(okno, "DGV_Pozycje").Columns.Cast(Of DataGridViewColumn).Where(Function(k) k.Visible).Select(Function(k) k.Name),
                      {"Zaznacz", "Nazwa", "Opis", "RazemNetto"})
