@@ -1,9 +1,10 @@
 ''' <summary>
-''' Grid controller: shows a list in a DataGridView as a table with a tick column first and one
-''' column per public property (of simple type) of the list's items; the items' GUID is kept in a
-''' hidden column. It ticks a row on a click in the tick column, enables the controls given to
-''' Dodaj_Control_Do_EnabledAfterCheck while a row is ticked, and filters the text columns with the
-''' filter box and buttons it is given.
+''' Grid controller: shows a list in a DataGridView, a tick column first and one column per public
+''' property (of simple type) of the list's items; the items' GUID is kept in a hidden column. It
+''' ticks a row on a click in the tick column, enables the controls given to
+''' Dodaj_Control_Do_EnabledAfterCheck while a row is ticked, and filters the rows by the text columns
+''' with the filter box and buttons it is given. The rows are the grid's own, not bound to a data
+''' source (Mono leaves rows added to a bound table blank).
 ''' </summary>
 Public Class JKDGV_Class
 
@@ -15,7 +16,6 @@ Public Class JKDGV_Class
     Private ReadOnly _CheckBox_EditOnGrid As CheckBox
     Private ReadOnly _TextBox_Filtr As TextBox
     Private ReadOnly _CheckBox_AutoSzukanie As CheckBox
-    Private ReadOnly _Dane As New DataTable
     Private ReadOnly _Wlasciwosci As Reflection.PropertyInfo()
     Private ReadOnly _EnabledAfterCheck As New List(Of Control)
     Private ReadOnly _WierszSumowania As New Label With {.Dock = DockStyle.Bottom, .Height = 18, .BackColor = Color.LightYellow}
@@ -32,15 +32,15 @@ Public Class JKDGV_Class
                    Optional Lista As IEnumerable = Nothing)
         _DGV = DGV : _Kolumny = Kolumny : _CheckBox_EditOnGrid = CheckBox_EditOnGrid
         _TextBox_Filtr = TextBox_Filtr : _CheckBox_AutoSzukanie = CheckBox_AutoSzukanie : _Lista = Lista
-        _Dane.Columns.Add(Kolumna_Zaznacz, GetType(Boolean))
+        _DGV.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = Kolumna_Zaznacz, .HeaderText = Kolumna_Zaznacz})
         _Wlasciwosci = Lista.GetType.GetGenericArguments()(0).GetProperties.Where(
             Function(w) w.PropertyType.IsPrimitive OrElse w.PropertyType Is GetType(String) OrElse w.PropertyType Is GetType(Decimal) OrElse w.PropertyType Is GetType(Date)).ToArray
         For Each w In _Wlasciwosci
-            _Dane.Columns.Add(w.Name, w.PropertyType)
+            _DGV.Columns.Add(New DataGridViewTextBoxColumn With {.Name = w.Name, .HeaderText = w.Name, .ValueType = w.PropertyType})
         Next
-        _Dane.Columns.Add(Kolumna_GUID, GetType(String))
-        _DGV.DataSource = _Dane
-        _DGV.Columns(Kolumna_GUID).Visible = False
+        _DGV.Columns.Add(New DataGridViewTextBoxColumn With {.Name = Kolumna_GUID, .Visible = False})
+        _DGV.RowTemplate.Height = Math.Max(_DGV.RowTemplate.Height, _DGV.Font.Height + 9)
+        _DGV.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         _DGV.Controls.Add(_WierszSumowania)
         AddHandler _DGV.CellClick, AddressOf DGV_CellClick
         AddHandler Button_Filtruj.Click, Sub() Filtruj()
@@ -56,25 +56,21 @@ Public Class JKDGV_Class
     Public Sub Odswiez_DGV(Kasuj_Zaznaczenia As Boolean, Optional Lista As IEnumerable = Nothing)
         If Lista IsNot Nothing Then _Lista = Lista
         Dim zaznaczone = If(Kasuj_Zaznaczenia, New List(Of String), GetChecked_Dictionary.Values.Select(Function(w) w.Column_Guid_Value).ToList)
-        _Dane.Rows.Clear()
+        _DGV.Rows.Clear()
         For Each element In _Lista
             Dim guid = CStr(CallByName(element, Kolumna_GUID, CallType.Get))
-            _Dane.Rows.Add(New Object() {zaznaczone.Contains(guid)}.Concat(_Wlasciwosci.Select(Function(w) w.GetValue(element))).Concat({guid}).ToArray)
+            _DGV.Rows.Add(New Object() {zaznaczone.Contains(guid)}.Concat(_Wlasciwosci.Select(Function(w) w.GetValue(element))).Concat({guid}).ToArray)
         Next
         _WierszSumowania.Text = "Razem: " & String.Join("   ", _Wlasciwosci.Where(Function(w) w.PropertyType Is GetType(Decimal)).Select(
-            Function(w) w.Name & " = " & _Dane.Rows.Cast(Of DataRow).Sum(Function(r) CDec(r(w.Name))).ToString("N2")))
+            Function(w) w.Name & " = " & _DGV.Rows.Cast(Of DataGridViewRow).Sum(Function(r) CDec(r.Cells(w.Name).Value)).ToString("N2")))
+        Filtruj()
         Ustaw_EnabledAfterCheck()
     End Sub
 
     ''' <summary>The ticked rows by their index, each with its item's GUID.</summary>
     Public Function GetChecked_Dictionary() As Dictionary(Of Integer, JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class)
-        Dim wynik As New Dictionary(Of Integer, JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class)
-        For i = 0 To _Dane.Rows.Count - 1
-            If CBool(_Dane.Rows(i)(Kolumna_Zaznacz)) Then
-                wynik.Add(i, New JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class With {.Column_Guid_Value = _Dane.Rows(i)(Kolumna_GUID)})
-            End If
-        Next
-        Return wynik
+        Return _DGV.Rows.Cast(Of DataGridViewRow).Where(Function(r) CBool(r.Cells(Kolumna_Zaznacz).Value)).ToDictionary(
+            Function(r) r.Index, Function(r) New JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class With {.Column_Guid_Value = r.Cells(Kolumna_GUID).Value})
     End Function
 
     ''' <summary>The control is enabled while at least one row is ticked.</summary>
@@ -83,12 +79,10 @@ Public Class JKDGV_Class
         Ustaw_EnabledAfterCheck()
     End Sub
 
-    ''' <summary>Leaves the data read-only and hides the switch for editing on the grid.</summary>
+    ''' <summary>Leaves the grid read-only (ticks are set by the click handler) and hides the switch for editing on it.</summary>
     Public Sub Ukryj_Menu_Tylko_Odczyt_Danych()
         _CheckBox_EditOnGrid.Visible = False
-        For Each kolumna As DataGridViewColumn In _DGV.Columns
-            kolumna.ReadOnly = kolumna.Name <> Kolumna_Zaznacz
-        Next
+        _DGV.ReadOnly = True
     End Sub
 
     Public Sub WierszSumowania_Ukryj()
@@ -97,25 +91,26 @@ Public Class JKDGV_Class
 
     Private Sub DGV_CellClick(sender As Object, e As DataGridViewCellEventArgs)
         If e.ColumnIndex <> 0 OrElse e.RowIndex < 0 Then Return
-        Dim wiersz = CType(_DGV.Rows(e.RowIndex).DataBoundItem, DataRowView)
-        wiersz(Kolumna_Zaznacz) = Not CBool(wiersz(Kolumna_Zaznacz))
-        wiersz.EndEdit()
+        Dim komorka = _DGV.Rows(e.RowIndex).Cells(Kolumna_Zaznacz)
+        komorka.Value = Not CBool(komorka.Value)
         Ustaw_EnabledAfterCheck()
     End Sub
 
     Private Sub Ustaw_EnabledAfterCheck()
-        Dim jest = _Dane.Rows.Cast(Of DataRow).Any(Function(r) CBool(r(Kolumna_Zaznacz)))
+        Dim jest = GetChecked_Dictionary.Count > 0
         For Each kontrolka In _EnabledAfterCheck
             kontrolka.Enabled = jest
         Next
     End Sub
 
-    ''' <summary>Keeps the rows whose text columns (Tekst) contain the filter's text.</summary>
+    ''' <summary>Shows only the rows whose text columns (Tekst) contain the filter's text.</summary>
     Private Sub Filtruj()
-        Dim tekst = String.Concat(_TextBox_Filtr.Text.Trim.Select(Function(z) If("[]*%".Contains(z), "[" & z & "]", CStr(z)))).Replace("'", "''")
-        _Dane.DefaultView.RowFilter = If(tekst = "", "", String.Join(" OR ",
-            _Kolumny.Typy.Where(Function(k) k.Value = Kolumny_Class.Kolumna_Class.SQL_DataColumn_Typ_Danych_Enum.Tekst AndAlso _Dane.Columns.Contains(k.Key)).Select(
-                Function(k) "[" & k.Key & "] LIKE '%" & tekst & "%'")))
+        Dim tekst = _TextBox_Filtr.Text.Trim
+        Dim kolumny = _Kolumny.Typy.Where(Function(k) k.Value = Kolumny_Class.Kolumna_Class.SQL_DataColumn_Typ_Danych_Enum.Tekst).Select(Function(k) k.Key).ToList
+        _DGV.CurrentCell = Nothing
+        For Each wiersz As DataGridViewRow In _DGV.Rows
+            wiersz.Visible = tekst = "" OrElse kolumny.Any(Function(k) CStr(wiersz.Cells(k).Value).IndexOf(tekst, StringComparison.CurrentCultureIgnoreCase) >= 0)
+        Next
     End Sub
 
     ''' <summary>Settings of the grid's columns.</summary>

@@ -84,6 +84,7 @@ Partial Class Form4
         Me.DGV_Check_Lic.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
         Me.DGV_Check_Lic.HeaderText = "Format dostęny"
         Me.DGV_Check_Lic.Name = "DGV_Check_Lic"
+        Me.DGV_Check_Lic.ReadOnly = True
         Me.DGV_Check_Lic.Width = 77
         '
         'DGV_Formaty_Nazwa

@@ -26,10 +26,10 @@ Public Class Testy_Lista
     Public Sub Filtr_zostawia_pasujacych_a_kasowanie_przywraca_wszystkich()
         Dim okno = Uruchom_Z_Formatem()
         Wczytaj(okno, Skoroszyt)
-        Dim dgv = Kontrolka(Of DataGridView)(okno, "DGV_Pozycje")
+        Dim widoczne = Function() Kontrolka(Of DataGridView)(okno, "DGV_Pozycje").Rows.Cast(Of DataGridViewRow).Where(Function(w) w.Visible).Select(Function(w) CStr(w.Cells("Nazwa").Value)).ToArray
         Kontrolka(Of TextBox)(okno, "TextBox2").Text = "KOWAL"
-        Assert.Equal({"Jan Kowalski"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(w) CStr(w.Cells("Nazwa").Value)))
+        Assert.Equal({"Jan Kowalski"}, widoczne())
         Kontrolka(Of Button)(okno, "Button_Towary_FiltrujKasuj").PerformClick()
-        Assert.Equal(3, dgv.Rows.Count)
+        Assert.Equal(3, widoczne().Length)
     End Sub
 End Class
