@@ -1,7 +1,6 @@
 ''' <summary>Login to Optima and the documents created through its COM API.</summary>
 Public Module JK_Module_Optima
 
-    Public JK_OPT_Application As CDNBase.Application
     Public JK_OPT_Login As CDNBase.ILogin
     Public JK_OPT_Sesja As CDNBase.AdoSession
 
@@ -15,7 +14,6 @@ Public Module JK_Module_Optima
                                          Optional Czy_Okno_Logowania As Boolean = False) As Boolean
         Try
             Login = Aplikacja.Login(If(Kod_Operatora, _Optima_Operator), If(Haslo, _Optima_Haslo), Firma.SelectedItem.Key, Moduly)
-            JK_OPT_Application = Aplikacja
             Return True
         Catch ex As Exception
             JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Biale, JK_Funkcje_Graficzne._Ikona.Error, "Logowanie do Optimy",
