@@ -24,10 +24,7 @@ Public Module JK_Rejestry
     End Sub
 End Module
 
-''' <summary>
-''' The program's settings, one value per name and per database, under the program's key. An
-''' empty database name means the database that Connection_Baza is connected to.
-''' </summary>
+''' <summary>The program's settings, one value per name and per database, under the program's key.</summary>
 Public Module JK_CFG
 
     Public Sub JK_CFG_Zapisz(Nazwa As String, Wartosc As Object, Baza As String)
@@ -44,6 +41,6 @@ Public Module JK_CFG
     End Function
 
     Private Function Klucz_Bazy(Baza As String) As RegistryKey
-        Return Klucz_Programu("CFG\" & If(Baza = "", Connection_Baza.Database, Baza))
+        Return Klucz_Programu("CFG\" & Baza)
     End Function
 End Module

@@ -621,11 +621,12 @@ Public Class Form31
         JK_Bibliotekax_4.Module_JK_Tabele.Tabeal_STAT()
         JK_Bibliotekax_4.Module_JK_Tabele.Tabeal_Komunikaty()
         Dim temp_load As Boolean = _load
-        _load = True : _load = temp_load
+        _load = True
         Odczytaj_Dostepne_Formaty_Plikow(TSCB_Wielofirmowosc.SelectedItem.value)
         ' Restores the saved format index for the newly selected database. The same range rule
         ' applies as in Load.
         If ComboBox_TypPliku.Items.Count > 0 Then ComboBox_TypPliku.SelectedIndex = JK_Bibliotekax_4.JK_CFG.JK_CFG_Odczytaj_Wartosc("Wybrany typ pliku", TSCB_Wielofirmowosc.SelectedItem.value)
+        _load = temp_load
     End Sub
 
     Public Sub Wczytaj_PLIK()

@@ -89,7 +89,7 @@ Public Class Form4
 
         ' An empty stored value splits into a single "", which is not "1", so the first format
         ' loads unticked.
-        tab_wartosci = JK_CFG.JK_CFG_Odczytaj_Wartosc("Ustawienia formatów", "", "").ToString.Split("^"c)
+        tab_wartosci = JK_CFG.JK_CFG_Odczytaj_Wartosc("Ustawienia formatów", _baza, "").ToString.Split("^"c)
 
 
 

@@ -52,14 +52,17 @@ Public Module JK_Module_Towary
                 connectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pOpenFileDialog.FileName & ";Extended Properties='Excel 12.0;HDR=" & IIf(Czy_Naglowki = True, "YES", "No") & "';"
                 Dim sql As String = "SELECT * FROM [" & nazwa_arkusza & "$" & zakres_danych & "]"
                 Dim connection As New OleDbConnection(connectionString)
-                connection.Open()
-                Dim command As New OleDbCommand(sql, connection)
-                Dim adapter As New OleDbDataAdapter(command)
-                adapter.Fill(dt)
-                adapter.Dispose()
-                command.Dispose()
-                connection.Close()
-                connection.Dispose()
+                Try
+                    connection.Open()
+                    Dim command As New OleDbCommand(sql, connection)
+                    Dim adapter As New OleDbDataAdapter(command)
+                    adapter.Fill(dt)
+                    adapter.Dispose()
+                    command.Dispose()
+                Finally
+                    connection.Close()
+                    connection.Dispose()
+                End Try
 
                 Dim _Dictionary = New Dictionary(Of String, String)
                 ' kolumny has the form "SOURCE~TARGET^SOURCE~TARGET", for example "F1~F1^F2~F2".

@@ -16,10 +16,13 @@ Public Class Testy_Formaty
                                Kontrolka(Of Button)(o, "Button_Zapisz").PerformClick()
                            End Sub)
         Assert.Equal({"RENTEREN_SUMA.xlsm"}, Formaty(okno))
+        Dim zaznaczony = False
         Konfiguracja(okno, Sub(o)
+                               zaznaczony = CBool(Kontrolka(Of DataGridView)(o, "DGV").Rows(0).Cells(0).Value)
                                Kontrolka(Of Button)(o, "Button_UnCheckAll").PerformClick()
                                Kontrolka(Of Button)(o, "Button_Zamknij").PerformClick()
                            End Sub)
+        Assert.True(zaznaczony)
         Assert.Equal({"RENTEREN_SUMA.xlsm"}, Formaty(okno))
         Konfiguracja(okno, Sub(o)
                                Kontrolka(Of Button)(o, "Button_UnCheckAll").PerformClick()
