@@ -49,7 +49,7 @@ Public Class Form31
         AddHandler TSCB_Wielofirmowosc.SelectedIndexChanged, AddressOf TSCB_WielofirmowoscSelectedIndexChanged
     End Sub
 
-    Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form31_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         JK_Bibliotekax_4.Module_JK_Licencja._Czy_Wersja_Demo = JK_Bibliotekax_4.Module_JK_Licencja._Czy_Wersja_Demo
         JK_Bibliotekax_4.Module_JK_Licencja._Licencja_WersjaNr = JK_Bibliotekax_4.Module_JK_Licencja._Licencja_WersjaNr
         ' This must run before the rest of Load, because Load and every handler read
