@@ -12,7 +12,7 @@ Public Class Form31
     ''' Grid controller bound to DGV_Pozycje in Ustaw_Grid. It is Nothing until then, hence the
     ''' IsNothing checks in the handlers.
     ''' </summary>
-    Public x As JK_Bibliotekax_4.JKDGV_Class
+    Public JKDGV_Pozycje As JK_Bibliotekax_4.JKDGV_Class
 
     Public Sub New()
         MyBase.New
@@ -108,12 +108,12 @@ Public Class Form31
     End Sub
 
     ''' <summary>
-    ''' Binds x to the document list and sets which columns are shown. Of the totals, only
-    ''' RazemNetto is visible.
+    ''' Binds JKDGV_Pozycje to the document list and sets which columns are shown. Of the totals,
+    ''' only RazemNetto is visible.
     ''' </summary>
     Private Sub Ustaw_Grid()
         Dim Kolumny As New JK_Bibliotekax_4.JKDGV_Class.Kolumny_Class
-        x = New JK_Bibliotekax_4.JKDGV_Class(DGV_Pozycje,
+        JKDGV_Pozycje = New JK_Bibliotekax_4.JKDGV_Class(DGV_Pozycje,
                                              Kolumny,
                                              CheckBox_EditOnGrid,
                                              Button_Towary_Filtruj,
@@ -242,9 +242,9 @@ Public Class Form31
 
 
         '-------------------- USTAW PARAMETRY TABELI
-        x.Ukryj_Menu_Tylko_Odczyt_Danych()
-        x.Dodaj_Control_Do_EnabledAfterCheck(Button_Zapisz)
-        x.Odswiez_DGV(True) : x.WierszSumowania_Ukryj()
+        JKDGV_Pozycje.Ukryj_Menu_Tylko_Odczyt_Danych()
+        JKDGV_Pozycje.Dodaj_Control_Do_EnabledAfterCheck(Button_Zapisz)
+        JKDGV_Pozycje.Odswiez_DGV(True) : JKDGV_Pozycje.WierszSumowania_Ukryj()
 
     End Sub
 
@@ -414,7 +414,7 @@ Public Class Form31
 
                 ' Only rows checked in the grid are imported, and each one becomes at most one
                 ' document.
-                Dim zaznaczone As Dictionary(Of Integer, JK_Bibliotekax_4.JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = x.GetChecked_Dictionary()
+                Dim zaznaczone As Dictionary(Of Integer, JK_Bibliotekax_4.JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = JKDGV_Pozycje.GetChecked_Dictionary()
                 Dim ile_Dokumentow_Zaksiegowane As Integer = 0
 
                 For Each item In zaznaczone
@@ -569,8 +569,8 @@ Public Class Form31
         Wczytaj_PLIK()
         JK_Bibliotekax_4.JK_Reduktor_Pamieci.JK_Redukuj_Pamiec()
 
-        ' x is Nothing until Ustaw_Grid has run in Load.
-        If Not IsNothing(x) Then x.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
+        ' JKDGV_Pozycje is Nothing until Ustaw_Grid has run in Load.
+        If Not IsNothing(JKDGV_Pozycje) Then JKDGV_Pozycje.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
     End Sub
 
     ''' <summary>
@@ -584,7 +584,7 @@ Public Class Form31
         ' again.
         Button_Zapisz.Text = "Rozpocznij import" : Button_Zapisz.Enabled = False
         ___Dokumenty_HA_Czynsze_Class = Nothing
-        If Not IsNothing(x) Then x.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
+        If Not IsNothing(JKDGV_Pozycje) Then JKDGV_Pozycje.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
         Button_Zapisz.Enabled = False
         If Not _load Then
             ' The choice is stored per database, keyed by the selected company.
@@ -601,7 +601,7 @@ Public Class Form31
     ''' </summary>
     Private Sub TSCB_WielofirmowoscSelectedIndexChanged(sender As Object, e As EventArgs)
         ___Dokumenty_HA_Czynsze_Class = Nothing
-        If Not IsNothing(x) Then x.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
+        If Not IsNothing(JKDGV_Pozycje) Then JKDGV_Pozycje.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
 
         ' With server S, database DB1 and integrated security, this gives "Data Source=S;Initial
         ' Catalog=DB1;Integrated Security=True". Otherwise the user id and password are appended
@@ -657,7 +657,7 @@ Public Class Form31
             Dim XMLfile_Sting As String = ""
             Try
                 ___Dokumenty_HA_Czynsze_Class = Nothing
-                If Not IsNothing(x) Then x.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
+                If Not IsNothing(JKDGV_Pozycje) Then JKDGV_Pozycje.Odswiez_DGV(True, ___Dokumenty_HA_Czynsze_Class.Dokumenty_HA_Czynsze)
                 TSL_Status.Visible = True : TSL_Status.Text = "Wczytywanie danych..." : TS_ProgressBar.Visible = True : Application.DoEvents()
 
                 If _Wybor_Czy_EXCEL Then

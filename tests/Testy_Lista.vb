@@ -2,7 +2,7 @@
 Public Class Testy_Lista
 
     Private Shared Function Zaznaczeni(Okno As Form31) As String()
-        Return Okno.x.GetChecked_Dictionary.Values.Select(Function(w) ___Dokumenty_HA_Czynsze_Class.Oddaj_Dokument_By_GUID(w.Column_Guid_Value).Platnik.Kod).ToArray
+        Return Okno.JKDGV_Pozycje.GetChecked_Dictionary.Values.Select(Function(w) ___Dokumenty_HA_Czynsze_Class.Oddaj_Dokument_By_GUID(w.Column_Guid_Value).Platnik.Kod).ToArray
     End Function
 
     <Fact>
