@@ -631,8 +631,6 @@ Public Class Form31
 
     Public Sub Wczytaj_PLIK()
         Button_Zapisz.Text = "Rozpocznij import" : Button_Zapisz.Enabled = False
-        ' Code page 65001 is UTF-8. It is used only in the XML branch.
-        Dim System_Encoding_Standard As Text.Encoding = System.Text.Encoding.GetEncoding(65001)
         Dim _FilterKomunikat As String = "Plik XML|*.xml"
         Dim _FilterPliku As String = "*.xml"
         Dim _Wybor_Czy_EXCEL As Boolean = False
@@ -668,7 +666,7 @@ Public Class Form31
                             oo()
                     End Select
                 Else
-                    Dim sr As New IO.StreamReader(pOpenFileDialog.FileName, System_Encoding_Standard)
+                    Dim sr As New IO.StreamReader(pOpenFileDialog.FileName, System.Text.Encoding.UTF8)
                     ' "&amp;" is replaced by a single space before decoding, so "A &amp; B"
                     ' becomes "A   B".
                     XMLfile_Sting = sr.ReadToEnd() : XMLfile_Sting = XMLfile_Sting.Replace("&amp;", " ") : sr.Close()

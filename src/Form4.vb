@@ -161,11 +161,8 @@ Public Class Form4
             Next
             Application.DoEvents()
 
-            ' Code page 65001 is UTF-8. The file is read once and the same text is passed to every
-            ' format test.
-            Dim enc = System.Text.Encoding.GetEncoding(65001)
-
-            Dim sr As New System.IO.StreamReader(ofd.FileName, enc)
+            ' The file is read once, as UTF-8, and the same text is passed to every format test.
+            Dim sr As New System.IO.StreamReader(ofd.FileName, System.Text.Encoding.UTF8)
 
 
             Dim dok As String = sr.ReadToEnd
