@@ -83,10 +83,6 @@ Public Class Form4
         ' przetworzenie danych
         Dim tab_wartosci(-1) As String
 
-        Dim _pusty = Space(200)
-        _pusty = _pusty.Replace(" ", "^1")
-        _pusty = Mid(_pusty, 2)
-
         ' An empty stored value splits into a single "", which is not "1", so the first format
         ' loads unticked.
         tab_wartosci = JK_CFG.JK_CFG_Odczytaj_Wartosc("Ustawienia formatów", _baza, "").ToString.Split("^"c)
@@ -108,7 +104,7 @@ Public Class Form4
         ' Rows.Add returns the new row's index, which is also the position of its flag.
         Dim nr_row As Integer = DGV.Rows.Add(1)
 
-        DGV.Rows(nr_row).Cells("DGV_Check_Lic").Value = IIf(tab_wartosci(nr_row) = "1", True, False)
+        DGV.Rows(nr_row).Cells("DGV_Check_Lic").Value = (tab_wartosci(nr_row) = "1")
         DGV.Rows(nr_row).Cells("DGV_Formaty_Nazwa").Value = "INBAP_SUMA.xlsm"
 
 
@@ -141,11 +137,10 @@ Public Class Form4
     Private Sub Button_Testuj_Plik_Click(sender As Object, e As EventArgs) Handles Button_Testuj_Plik.Click
 
         Dim ofd As New OpenFileDialog()
-        Dim Filter As String = "Wszystkie pliki|*.*"
 
         Dim Wybrany_plik As String = "*.*"
 
-        ofd.Filter = Filter
+        ofd.Filter = "Wszystkie pliki|*.*"
         ofd.FileName = Wybrany_plik
 
         ofd.ShowDialog()
