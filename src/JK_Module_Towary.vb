@@ -88,7 +88,7 @@ Public Module JK_Module_Towary
                         ' Only rows whose first column (F1, column A) holds non-blank text become
                         ' documents.
                         If Not IsDBNull(rFat("f1")) Then
-                            If Not IsNothing((rFat("f1"))) Then
+                            If Not IsNothing(rFat("f1")) Then
                                 If (rFat("f1") & "").ToString.Trim <> "" Then
                                     ___Dokument_HA_Czynsze_Class = Nothing
                                     ___Dokument_HA_Czynsze_Class.Typ_NB = Dokument_Typ_NB_Enum.NB
@@ -105,9 +105,9 @@ Public Module JK_Module_Towary
                                             ' name. F6 to F18 (even numbers) and F21 each add one
                                             ' charge line when not empty.
                                             Select Case _nazwa.ToUpper
-                                                Case "F3".ToUpper
+                                                Case "F3"
                                                     ___Dokument_HA_Czynsze_Class.Platnik.Kod = Value
-                                                Case "F4".ToUpper
+                                                Case "F4"
                                                     ___Dokument_HA_Czynsze_Class.Platnik.Nazwa_rozbij_na_123(Value)
                                                 Case "F6"
                                                     If Value <> "" Then
@@ -263,7 +263,7 @@ Public Module JK_Module_Towary
 
         ' Builds "F1~F1^F2~F2^...^F21~F21". The loop leaves a leading "^", removed below. Column
         ' F22 (V) is read but has no entry, so it is ignored.
-        For i = 1 To 21 Step 1
+        For i = 1 To 21
             kolumny = kolumny & "^F" & CStr(i) & "~F" & CStr(i)
         Next
 
