@@ -76,7 +76,7 @@ Public Module JK_Module_Towary
                     ' without "~" fails on temp_s(1). Both end in the outer Catch.
                     _Dictionary.Add(temp_s(0).Replace(".", "#"), temp_s(1))
                 Next
-                Dim mm_a As Boolean = False
+                Dim Czy_Wczytano As Boolean = False
                 Try
                     Dim _nazwa As String = ""
                     ' Earlier results are dropped, so each call rebuilds the collection from this
@@ -220,10 +220,10 @@ Public Module JK_Module_Towary
                             End If
                         End If
                     Next
-                    mm_a = True
-                    ' mm_a is always True at this point, so a completed read returns True whether
-                    ' or not Czy_Test is set.
-                    Wczytaj___XLS = IIf(Czy_Test = True, mm_a, True)
+                    Czy_Wczytano = True
+                    ' Czy_Wczytano is always True at this point, so a completed read returns True
+                    ' whether or not Czy_Test is set.
+                    Wczytaj___XLS = IIf(Czy_Test = True, Czy_Wczytano, True)
                     ' Returning here skips the line after the outer Try. After a successful read
                     ' the progress bar stays visible and Button_Zapisz stays disabled.
                     Exit Function
