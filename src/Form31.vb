@@ -85,10 +85,10 @@ Public Class Form31
 
     Private Sub Odczytaj_Dostepne_Formaty_Plikow(_Baza As String)
         Dim Konfiguracja As New Form4 : Konfiguracja._Baza = _Baza : Konfiguracja.Wczytaj_Dane(_Baza)
-        Dim ustawieniaLista_textBox As String = JK_Bibliotekax_4.JK_CFG.JK_CFG_Odczytaj_Wartosc("Ustawienia formatów", _Baza).ToString
+        Dim ustawieniaLista_Tekst As String = JK_Bibliotekax_4.JK_CFG.JK_CFG_Odczytaj_Wartosc("Ustawienia formatów", _Baza).ToString
         ' The setting is a "^"-separated list of flags indexed by Oddaj_Numer_Formatu, and "1"
         ' enables that format. For "1^0", entry 0 is "1", so RENTEREN_SUMA.xlsm is listed.
-        Dim ustawieniaLista As String() = ustawieniaLista_textBox.Split("^"c)
+        Dim ustawieniaLista As String() = ustawieniaLista_Tekst.Split("^"c)
         ' Pad to 101 entries (0 to 100) so any format number up to 100 can be read without going
         ' out of range. Entries beyond 100 are dropped.
         ReDim Preserve ustawieniaLista(100)
